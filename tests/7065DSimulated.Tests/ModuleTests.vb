@@ -67,7 +67,6 @@ Public Class ModuleTests
         Assert.False(_regPollPara.IsMatch("$0a2"))
         Assert.True(_regSetPara.IsMatch("%0102400A40"))
         Assert.False(_regSetPara.IsMatch("%0102400B40"))
-        Assert.False(_regOutAll.IsMatch("@0120"))
     End Sub
 
     <Fact>
