@@ -184,10 +184,11 @@ Module ByteProcess
 
     Public Function FourHexCharsToInteger(ByVal strHexChars As String) As Integer
         Dim strText As String = NormalizeHexChars(strHexChars)
-        ' Any length other than 4 after normalizing returns 0. The result is unsigned, 0 to 65535:
-        ' "FFFF" gives 65535.
+        ' Any length other than 4 after normalizing, or a character that is not a hex digit, returns
+        ' 0. The result is unsigned, 0 to 65535: "FFFF" gives 65535.
         If strText.Length <> 4 Then Return 0
-        Dim iRet As Integer = Integer.Parse(strText, Globalization.NumberStyles.AllowHexSpecifier)
+        Dim iRet As Integer
+        If Not Integer.TryParse(strText, Globalization.NumberStyles.AllowHexSpecifier, Nothing, iRet) Then Return 0
         Return iRet
     End Function
 
@@ -280,10 +281,8 @@ Module ByteProcess
     ' 统一编码解码函数
     '=======================================================================================
     Public Function ContainChinese(ByVal strVal As String) As Boolean
-        Dim encoding = New ASCIIEncoding()
-        Dim bs As Byte() = encoding.GetBytes(strVal)
-        For Each b As Byte In bs
-            If (b = 63) Then '非ASCII字符（如中文或全角字符）都会被替换为63（0x3F 问号?）
+        For Each c As Char In strVal
+            If AscW(c) > 127 Then '非ASCII字符（如中文或全角字符）
                 Return True
             End If
         Next
@@ -335,6 +334,7 @@ Module ByteProcess
         If strEncodedHex = "" OrElse strKey = "" Then Return ""
         Dim encode As New UnicodeEncoding(bigEndian, True)
         Dim bEncoded As Byte() = HexCharsToBytes(strEncodedHex)
+        If bEncoded Is Nothing Then Return ""
         Dim bKey As Byte() = encode.GetBytes(strKey)
         Dim nKeyIndex As Integer = 0
         For I As Integer = 0 To bEncoded.Length - 1

@@ -50,7 +50,7 @@ Module Main
     End Function
 
     Public strCodeArray As String = "030405060708090A"
-    Public nBaudRateCode(8) As Integer
+    Public nBaudRateCode(7) As Integer
 
     Public Sub InitBaudRateArray()
         nBaudRateCode(0) = 1200
@@ -71,7 +71,7 @@ Module Main
         End If
 
         Dim k As Integer = strCodeArray.IndexOf(strCode)
-        If k < 0 Then Return 0
+        If k < 0 OrElse k Mod 2 <> 0 Then Return 0
 
         ' Each code takes two characters, so halving the offset gives the table index: "06" is
         ' found at 6, giving index 3 and 9600 baud.

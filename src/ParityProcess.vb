@@ -220,8 +220,10 @@ Module ParityProcess
             sum = sum + (byBuffer(i * 2 + 1) * 256 + byBuffer(i * 2))
         Next
 
-        ' Carries above 16 bits are added back once, and then the result is inverted. Example:
-        ' 0xFFFF + 0x0002 = 0x10001, which folds to 0x0002 and inverts to 0xFFFD.
+        ' Carries above 16 bits are added back, twice, since the first fold can carry again, and
+        ' then the result is inverted. Example: 0xFFFF + 0x0002 = 0x10001, which folds to 0x0002
+        ' and inverts to 0xFFFD.
+        sum = (sum And &HFFFF) + (sum \ 256 \ 256)
         Return WordToHexChars(Not CUInt(CUInt(sum And &HFFFF) + ((sum \ 256 \ 256) And &HFFFF)) And &HFFFF, False)
 
     End Function

@@ -167,12 +167,16 @@ Module PortsProcess
             If OpenPort(comm) = -1 Then
                 Continue For
             End If
-            '发送信息:ATS0?<回车>
-            comm.Write("ATS0?" & vbCr)
-            '等待信息
-            Dim sTemp As String = ReadTextDelay(comm, 200)
-            '关闭端口
-            ClosePort(comm)
+            Dim sTemp As String = ""
+            Try
+                '发送信息:ATS0?<回车>
+                comm.Write("ATS0?" & vbCr)
+                '等待信息
+                sTemp = ReadTextDelay(comm, 200)
+            Finally
+                '关闭端口
+                ClosePort(comm)
+            End Try
 
             If sTemp IsNot Nothing AndAlso sTemp.Length > 0 Then
                 bFind = True
@@ -181,7 +185,8 @@ Module PortsProcess
         Next
 
         ' comm still holds the name of the port that answered, because the loop exits right after
-        ' it.
+        ' it, and keeps it after Dispose.
+        comm.Dispose()
         If bFind Then Return comm.PortName
         Return ""
 
@@ -333,10 +338,12 @@ Module PortsProcess
             Dim byTemp(nCount - 1) As Byte
 
             Try
-                .Read(byTemp, 0, nCount)
+                nCount = .Read(byTemp, 0, nCount)
             Catch ex As Exception
                 Return ""
             End Try
+            ' Read may return fewer bytes than BytesToRead counted; only those are data.
+            ReDim Preserve byTemp(nCount - 1)
 
             '不检验,则读到后直接显示
             Return BytesToHexChars(byTemp)

@@ -11,6 +11,7 @@ Public Class ModuleTests
         Assert.Equal(0, GetBaudRateFromCode("6"))
         Assert.Equal("03", GetCodeFromBaudRate(1200))
         Assert.Equal("", GetCodeFromBaudRate(300))
+        Assert.Equal("", GetCodeFromBaudRate(0))
     End Sub
 
     <Fact>
@@ -54,6 +55,8 @@ Public Class ModuleTests
         Assert.Equal("$012" & vbCr, HexCharsToString(StringToHexChars("$012" & vbCr)))
         Assert.Equal(CByte(0), TwoHexCharsToByte("G1"))
         Assert.Equal(CByte(&H1A), TwoHexCharsToByte("1a"))
+        Assert.Equal(&HFFFF, FourHexCharsToInteger("ffff"))
+        Assert.Equal(0, FourHexCharsToInteger("12G4"))
         Assert.Equal(CByte(&H81), SetByteBit(1, 7))
         Assert.Equal(CByte(&HB), ResetByteBit(&HF, 2))
         Assert.Equal(CByte(&HF), ResetByteBit(&HF, 8))
