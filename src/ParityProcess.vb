@@ -33,7 +33,7 @@ Module ParityProcess
     ''' </summary>
     Public Function CheckXorStrValue(ByVal strData As String, Optional ByVal nDisplayMode As CommonParity.DisplayMode = CommonParity.DisplayMode.HexMode) As Boolean
 
-        Dim strCmpData, node As String
+        Dim strCmpData, strXor As String
 
         If nDisplayMode = CommonParity.DisplayMode.HexMode Then
             strCmpData = NormalizeHexChars(strData)
@@ -48,8 +48,8 @@ Module ParityProcess
             ' In text mode the last two characters are already the hex digits of the check byte,
             ' so only the part before them is converted.
             Dim s1 As String = strData.Substring(0, strData.Length - 2)
-            node = strData.Substring(strData.Length - 2)
-            strCmpData = StringToHexChars(s1) & node
+            strXor = strData.Substring(strData.Length - 2)
+            strCmpData = StringToHexChars(s1) & strXor
         End If
 
         If xorStrValue(strCmpData, CommonParity.DisplayMode.HexMode) = "00" Then
@@ -86,26 +86,26 @@ Module ParityProcess
 
     Public Function CheckAddStrValue(ByVal strData As String, Optional ByVal nDisplayMode As CommonParity.DisplayMode = CommonParity.DisplayMode.HexMode) As Boolean
 
-        Dim strCmpData, node As String
+        Dim strCmpData, strSum As String
         If nDisplayMode = CommonParity.DisplayMode.HexMode Then
             strCmpData = NormalizeHexChars(strData)
             If strCmpData.Length < 4 Then
                 Return False
             End If
-            node = strCmpData.Substring(strCmpData.Length - 2)
+            strSum = strCmpData.Substring(strCmpData.Length - 2)
         Else
             If strData.Length < 3 Then
                 Return False
             End If
             Dim s1 As String = strData.Substring(0, strData.Length - 2)
-            node = strData.Substring(strData.Length - 2)
-            strCmpData = StringToHexChars(s1) & node
+            strSum = strData.Substring(strData.Length - 2)
+            strCmpData = StringToHexChars(s1) & strSum
         End If
 
         ' A byte sum leaves no zero residue. So the sum of everything except the last two digits
         ' is recomputed and compared as text with the received digits, and that comparison is
         ' case-sensitive.
-        If node = addStrValue(strCmpData.Substring(0, strCmpData.Length - 2), CommonParity.DisplayMode.HexMode) Then
+        If strSum = addStrValue(strCmpData.Substring(0, strCmpData.Length - 2), CommonParity.DisplayMode.HexMode) Then
             Return True
         Else
             Return False

@@ -38,27 +38,27 @@ Module PortsProcess
     Public Sub AddPortNameToComboBox(ByRef cmb As ComboBox)
         '控件清空,然后升序添加
         Dim i As Integer
-        Dim Cntr As String() = GetPortsArray()
+        Dim PortNames As String() = GetPortsArray()
 
         ' With no ports present, the combo box is not cleared and keeps its old items.
-        If Cntr IsNot Nothing Then
+        If PortNames IsNot Nothing Then
             ' A string sort puts COM10 before COM2. So four-character names are added first and
             ' five-character names after them, giving COM1 to COM9 and then COM10 to COM99. Names
             ' of any other length are left out.
-            Array.Sort(Cntr)
+            Array.Sort(PortNames)
             cmb.Items.Clear()
             ' Sorted stays False so the control keeps this numeric order.
             cmb.Sorted = False
             '先添加低位端口
-            For i = 0 To Cntr.Length - 1
-                If Not IsNothing(Cntr(i)) AndAlso Cntr(i).Length = 4 Then
-                    cmb.Items.Add(Cntr(i))
+            For i = 0 To PortNames.Length - 1
+                If Not IsNothing(PortNames(i)) AndAlso PortNames(i).Length = 4 Then
+                    cmb.Items.Add(PortNames(i))
                 End If
             Next
             '再添加高位端口
-            For i = 0 To Cntr.Length - 1
-                If Not IsNothing(Cntr(i)) AndAlso Cntr(i).Length = 5 Then
-                    cmb.Items.Add(Cntr(i))
+            For i = 0 To PortNames.Length - 1
+                If Not IsNothing(PortNames(i)) AndAlso PortNames(i).Length = 5 Then
+                    cmb.Items.Add(PortNames(i))
                 End If
             Next
         End If
