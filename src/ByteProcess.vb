@@ -16,7 +16,7 @@ Module ByteProcess
     ' 返 回 值：合成后的新字符串
     ' 备    注：
     '----------------------------------------------
-    Public Function InsertCharToString(ByVal strData As String, Optional ByVal chSeg As Char = " ") As Object
+    Public Function InsertCharToString(ByVal strData As String, Optional ByVal chSeg As Char = " ") As String
         Dim strResult As String = ""
         ' Puts chSeg between characters but not after the last: "ABC" gives "A B C". An empty
         ' string gives "".
@@ -162,7 +162,7 @@ Module ByteProcess
         strPattern = "^([0-9A-F]){2}$"
         Dim rtn As Boolean
         Dim rx As Regex = New Regex(strPattern)
-        rtn = rx.IsMatch(CStr(strHexChars).ToUpper)
+        rtn = rx.IsMatch(strHexChars.ToUpper)
         Return rtn
     End Function
 

@@ -138,7 +138,7 @@ Module ParityProcess
         End If
 
         For i = 0 To byBuffer.Length - 1
-            crc = crc Xor CType(byBuffer(i), UInt16)
+            crc = crc Xor byBuffer(i)
             For j = 0 To 7
                 ' Testing the low bit and halving act as a right shift by one. The polynomial is
                 ' folded in whenever a 1 bit falls out.
@@ -224,7 +224,7 @@ Module ParityProcess
         ' then the result is inverted. Example: 0xFFFF + 0x0002 = 0x10001, which folds to 0x0002
         ' and inverts to 0xFFFD.
         sum = (sum And &HFFFF) + (sum \ 256 \ 256)
-        Return WordToHexChars(Not CUInt(CUInt(sum And &HFFFF) + ((sum \ 256 \ 256) And &HFFFF)) And &HFFFF, False)
+        Return WordToHexChars(Not CUInt((sum And &HFFFF) + ((sum \ 256 \ 256) And &HFFFF)) And &HFFFF, False)
 
     End Function
 

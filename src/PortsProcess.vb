@@ -399,7 +399,7 @@ Module PortsProcess
         Return HexCharsToString(ReadHexCharsDelay(comPort, nDelay))
     End Function
 
-    Public Function ReadTextDelayWithEnd(ByRef comPort As IO.Ports.SerialPort, ByVal nDelay As Integer, Optional ByVal bCR As Boolean = True) As Object
+    Public Function ReadTextDelayWithEnd(ByRef comPort As IO.Ports.SerialPort, ByVal nDelay As Integer, Optional ByVal bCR As Boolean = True) As String
         Dim strTemp As String = ""
         Dim nLastReadTime As Integer = Environment.TickCount
         Dim s As String
