@@ -60,11 +60,9 @@ Module ByteProcess
     ' 备    注：统一转换为大写，删除所有分隔符
     '----------------------------------------------
     Public Function NormalizeHexChars(ByVal strHexChars As String) As String
-        Dim strRetn As String
         ' Only spaces are removed; tabs, dashes or other separators stay. Upper case lets
         ' CheckTwoHexChars match lowercase input.
-        strRetn = TrimAllChar(strHexChars, " ").ToUpper
-        Return strRetn
+        Return TrimAllChar(strHexChars, " ").ToUpper
     End Function
 
     '----------------------------------------------
@@ -97,8 +95,7 @@ Module ByteProcess
     ' 备    注：
     '----------------------------------------------
     Public Function DeleteSpaceFromHexChars(ByVal strHexChars As String) As String
-        Dim strRetn As String = NormalizeHexChars(strHexChars)
-        Return strRetn
+        Return NormalizeHexChars(strHexChars)
     End Function
 
     '----------------------------------------------
@@ -112,8 +109,7 @@ Module ByteProcess
         If bNot Then iVal = Not iVal
         ' Only the low byte is kept: &H1234 gives "34", -1 gives "FF".
         iVal = iVal And 255
-        Dim strResult As String = iVal.ToString("X2")
-        Return strResult
+        Return iVal.ToString("X2")
     End Function
 
     '----------------------------------------------
@@ -160,10 +156,8 @@ Module ByteProcess
         Dim strPattern As String
         ' Exactly two hex digits. The input is upper-cased first, so "1f" passes.
         strPattern = "^([0-9A-F]){2}$"
-        Dim rtn As Boolean
         Dim rx As Regex = New Regex(strPattern)
-        rtn = rx.IsMatch(strHexChars.ToUpper)
-        Return rtn
+        Return rx.IsMatch(strHexChars.ToUpper)
     End Function
 
     '----------------------------------------------
@@ -228,15 +222,12 @@ Module ByteProcess
     Public Function StringToBytes(ByVal strVal As String) As Byte()
         Dim encode = New ASCIIEncoding()
         ' Characters outside ASCII become byte 63 ("?").
-        Dim bData As Byte() = encode.GetBytes(strVal)
-        Return bData
+        Return encode.GetBytes(strVal)
     End Function
 
     Public Function HexCharsToString(ByVal strHexChars As String) As String
-        Dim bData As Byte()
         ' A Nothing result here comes back as "" through BytesToString.
-        bData = HexCharsToBytes(strHexChars)
-        Return BytesToString(bData)
+        Return BytesToString(HexCharsToBytes(strHexChars))
     End Function
 
     Public Function StringToHexChars(ByVal strVal As String) As String
@@ -255,8 +246,7 @@ Module ByteProcess
     Public Function SwapTwoTwo(ByVal strSource As String) As String
         ' Any length other than 4 returns "". "AABB" gives "BBAA".
         If strSource.Length <> 4 Then Return ""
-        Dim strSwapped As String = strSource.Substring(2, 2) & strSource.Substring(0, 2)
-        Return strSwapped
+        Return strSource.Substring(2, 2) & strSource.Substring(0, 2)
     End Function
 
     '----------------------------------------------
@@ -305,8 +295,7 @@ Module ByteProcess
         If strHexChars.Length \ 4 = 0 Then Return ""
         Dim bytes As Byte() = HexCharsToBytes(strHexChars)
         ' bigEndian must match the order used when the hex text was produced.
-        Dim str As String = encode.GetString(bytes)
-        Return str
+        Return encode.GetString(bytes)
     End Function
 
     '    Encode unicode with unicode key 'Encode with Hex Key, bigEndian indicate with key bigEndian or littleEndian
@@ -347,14 +336,13 @@ Module ByteProcess
     End Function
 
     Public Function GetRandomByte(Optional ByVal nFrom As Byte = 0, Optional ByVal nTo As Byte = 255) As Byte
-        Dim retn, tmp As Byte
+        Dim retn As Byte
         If nFrom > nTo OrElse nFrom < 0 OrElse nTo > 255 Then Return 0
         Dim rnd = New Random()
         ' Redraws until the value lies in nFrom..nTo, both ends inclusive. Next() is non-negative,
         ' so Mod 256 gives 0..255.
         Do
-            tmp = rnd.Next() Mod 256
-            retn = tmp
+            retn = rnd.Next() Mod 256
         Loop While retn < nFrom OrElse retn > nTo
         Return retn
     End Function
