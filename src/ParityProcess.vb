@@ -220,11 +220,13 @@ Module ParityProcess
             sum = sum + (byBuffer(i * 2 + 1) * 256 + byBuffer(i * 2))
         Next
 
-        ' Carries above 16 bits are added back, twice, since the first fold can carry again, and
-        ' then the result is inverted. Example: 0xFFFF + 0x0002 = 0x10001, which folds to 0x0002
-        ' and inverts to 0xFFFD.
-        sum = (sum And &HFFFF) + (sum \ 256 \ 256)
-        Return WordToHexChars(Not CUInt((sum And &HFFFF) + ((sum \ 256 \ 256) And &HFFFF)) And &HFFFF, False)
+        ' Carries above 16 bits are added back until none is left, since a fold can carry again,
+        ' and then the result is inverted. Example: 0xFFFF + 0x0002 = 0x10001, which folds to
+        ' 0x0002 and inverts to 0xFFFD.
+        Do While sum > &HFFFF
+            sum = (sum And &HFFFF) + (sum \ 256 \ 256)
+        Loop
+        Return WordToHexChars(Not sum And &HFFFF, False)
 
     End Function
 
